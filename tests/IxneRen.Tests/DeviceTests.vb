@@ -1,0 +1,54 @@
+Imports Xunit
+
+''' <summary>
+''' The connect and target-check path of the first commit, against the stand-in device.
+''' </summary>
+Public Class DeviceTests
+    <Fact>
+    Public Sub ConnectTargetReachesTheDeviceAndFailsAtOnceWithNoneListening()
+        Dim frm = ShowForm()
+        frm.MaskedTxtIp.Text = "127.000.000.001"
+        Dim watch = Stopwatch.StartNew()
+        Assert.False(ConnectTarget())
+        Assert.InRange(watch.ElapsedMilliseconds, 0, 1500)
+        Using StartDevice(frm)
+            Assert.True(ConnectTarget())
+            DisconnectTarget()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckTargetComparesTheKind()
+        Dim frm = ShowForm()
+        Using StartDevice(frm)
+            Assert.True(ConnectTarget() AndAlso CheckTarget())
+            DisconnectTarget()
+        End Using
+        Using StartDevice(frm, kind:="RY")
+            Assert.True(ConnectTarget())
+            Assert.False(CheckTarget())
+            DisconnectTarget()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckDestinationTakesTheFirstCodeOfAGroupAndNotTheBootLoader()
+        Dim frm = ShowForm()
+        Dim type As Integer = &HFF
+        Using StartDevice(frm, CH_PLAN_U3032)
+            Assert.True(ConnectTarget() AndAlso CheckDestination(type))
+            Assert.Equal(TYPE_CH_PLAN_U3040, type)
+            DisconnectTarget()
+        End Using
+        Using StartDevice(frm, CH_PLAN_U3436)
+            Assert.True(ConnectTarget())
+            Assert.False(CheckDestination(type))
+            DisconnectTarget()
+        End Using
+        Using StartDevice(frm, boot:=True)
+            Assert.True(ConnectTarget())
+            Assert.False(CheckDestination(type))
+            DisconnectTarget()
+        End Using
+    End Sub
+End Class
