@@ -20,6 +20,10 @@ Public Class FrmMain
         Tl_Gui_Version_Job()
     End Sub
 
+    Private Sub BtnUpdate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnUpdate.Click
+        SubMsg(UpdateJob())
+    End Sub
+
     Private Sub MaskedTxtIp_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles MaskedTxtIp.Leave
         If CheckIPAddress(MaskedTxtIp.Text) Then MaskedTxtIp.Text = ZeroFillStrIp(MaskedTxtIp.Text)
     End Sub

@@ -7,6 +7,7 @@
 '''   8-11 address, 12-13 size: the bytes to read or written
 '''   14- size data bytes: in a write packet and in a read's ACK reply, nowhere else
 '''   then CHECK_SUM_SIZE bytes of CHECK_SUM_DUMMY.
+''' A main CPU sector erase carries area * &amp;H100 + number as its address.
 ''' </summary>
 Module modCmd
     Private Const CMD_HEAD_SIZE As Integer = 14
@@ -57,5 +58,53 @@ Module modCmd
     Public Function CmdTestReadRxEepromPage(ByRef ptData As T_DATA) As Boolean
         ptData.size = RX_EEPROM_PAGE_SIZE
         Return SendCmd(TARGET_TEST, CMD_TEST_READ_RX_EEPROM_PAGE, PACKET_READ, ptData)
+    End Function
+
+    Public Function CmdTestWriteRxEepromPage(ByRef ptData As T_DATA) As Boolean
+        Return SendCmd(TARGET_TEST, CMD_TEST_WRITE_RX_EEPROM_PAGE, PACKET_WRITE, ptData)
+    End Function
+
+    Public Function CmdMainCpuEnterSelfProgram() As Boolean
+        Return SendCmd(TARGET_MAIN_CPU, CMD_MAIN_CPU_ENTER_SELF_PROGRAM, PACKET_WRITE, New T_DATA)
+    End Function
+
+    Public Function CmdMainCpuRebootRequest() As Boolean
+        Return SendCmd(TARGET_MAIN_CPU, CMD_MAIN_CPU_REBOOT_REQUEST, PACKET_WRITE, New T_DATA)
+    End Function
+
+    Public Function CmdMainCpuFlashSectorErase(ByVal area As Byte, ByVal number As Byte) As Boolean
+        Return SendCmd(TARGET_MAIN_CPU, CMD_MAIN_CPU_FLASH_SECTOR_ERASE, PACKET_WRITE, New T_DATA With {.address = area * &H100 + number})
+    End Function
+
+    Public Function CmdMainCpuFlashPageWrite(ByRef ptData As T_DATA) As Boolean
+        Return SendCmd(TARGET_MAIN_CPU, CMD_MAIN_CPU_FLASH_PAGE_WRITE, PACKET_WRITE, ptData)
+    End Function
+
+    Public Function CmdMainCpuFlashPageRead(ByRef ptData As T_DATA) As Boolean
+        Return SendCmd(TARGET_MAIN_CPU, CMD_MAIN_CPU_FLASH_PAGE_READ, PACKET_READ, ptData)
+    End Function
+
+    Public Function CmdCfgFlashBulkErase() As Boolean
+        Return SendCmd(TARGET_FPGA_CFG, CMD_CFG_FLASH_BULK_ERASE, PACKET_WRITE, New T_DATA)
+    End Function
+
+    Public Function CmdCfgFlashPageProgram(ByRef ptData As T_DATA) As Boolean
+        Return SendCmd(TARGET_FPGA_CFG, CMD_CFG_FLASH_PAGE_PROGRAM, PACKET_WRITE, ptData)
+    End Function
+
+    Public Function CmdCfgFlashPageRead(ByRef ptData As T_DATA) As Boolean
+        Return SendCmd(TARGET_FPGA_CFG, CMD_CFG_FLASH_PAGE_READ, PACKET_READ, ptData)
+    End Function
+
+    Public Function CmdRmFlashBulkErase() As Boolean
+        Return SendCmd(TARGET_RM_FLASH, CMD_RM_FLASH_BULK_ERASE, PACKET_WRITE, New T_DATA)
+    End Function
+
+    Public Function CmdRmFlashPageProgram(ByRef ptData As T_DATA) As Boolean
+        Return SendCmd(TARGET_RM_FLASH, CMD_RM_FLASH_PAGE_PROGRAM, PACKET_WRITE, ptData)
+    End Function
+
+    Public Function CmdRmFlashPageRead(ByRef ptData As T_DATA) As Boolean
+        Return SendCmd(TARGET_RM_FLASH, CMD_RM_FLASH_PAGE_READ, PACKET_READ, ptData)
     End Function
 End Module
