@@ -8,6 +8,9 @@ Partial Class FrmMain
         Me.components = New System.ComponentModel.Container()
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
         Me.GUIVersionToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.GUIDetailVersionToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.UTILITYToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.VERSIONToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.LblIp = New System.Windows.Forms.Label()
         Me.MaskedTxtIp = New System.Windows.Forms.MaskedTextBox()
         Me.BtnUpdate = New System.Windows.Forms.Button()
@@ -17,8 +20,12 @@ Partial Class FrmMain
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.GUIVersionToolStripMenuItem})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.UTILITYToolStripMenuItem, Me.GUIVersionToolStripMenuItem, Me.GUIDetailVersionToolStripMenuItem})
+        Me.UTILITYToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.VERSIONToolStripMenuItem})
+        Me.UTILITYToolStripMenuItem.Text = "UTILITY"
+        Me.VERSIONToolStripMenuItem.Text = "VERSION"
         Me.GUIVersionToolStripMenuItem.Text = "GUI Version"
+        Me.GUIDetailVersionToolStripMenuItem.Text = "GUI Detail Version"
         '
         'LblIp
         '
@@ -40,16 +47,16 @@ Partial Class FrmMain
         'LblProgress
         '
         Me.LblProgress.Location = New System.Drawing.Point(12, 72)
-        Me.LblProgress.Size = New System.Drawing.Size(290, 18)
+        Me.LblProgress.Size = New System.Drawing.Size(396, 18)
         '
         'PrgBarUpdate
         '
         Me.PrgBarUpdate.Location = New System.Drawing.Point(12, 95)
-        Me.PrgBarUpdate.Size = New System.Drawing.Size(290, 20)
+        Me.PrgBarUpdate.Size = New System.Drawing.Size(396, 20)
         '
         'FrmMain
         '
-        Me.ClientSize = New System.Drawing.Size(314, 130)
+        Me.ClientSize = New System.Drawing.Size(420, 130)
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.MenuStrip1, Me.LblIp, Me.MaskedTxtIp, Me.BtnUpdate, Me.LblProgress, Me.PrgBarUpdate})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.MainMenuStrip = Me.MenuStrip1
@@ -58,6 +65,9 @@ Partial Class FrmMain
 
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Friend WithEvents GUIVersionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GUIDetailVersionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UTILITYToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VERSIONToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents LblIp As System.Windows.Forms.Label
     Friend WithEvents MaskedTxtIp As System.Windows.Forms.MaskedTextBox
     Friend WithEvents BtnUpdate As System.Windows.Forms.Button

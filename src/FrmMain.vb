@@ -20,6 +20,14 @@ Public Class FrmMain
         Tl_Gui_Version_Job()
     End Sub
 
+    Private Sub GUIDetailVersionToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles GUIDetailVersionToolStripMenuItem.Click
+        SubMsg(MSG_GUI_DETAIL_VERSION)
+    End Sub
+
+    Private Sub VERSIONToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles VERSIONToolStripMenuItem.Click
+        SubMsg(Tl_Apl_Version_Job())
+    End Sub
+
     Private Sub BtnUpdate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnUpdate.Click
         SubMsg(UpdateJob())
     End Sub

@@ -11,6 +11,7 @@
 ''' </summary>
 Module modCmd
     Private Const CMD_HEAD_SIZE As Integer = 14
+    Private Const VERSION_SIZE As Integer = &H10
 
     ''' <summary>
     ''' Sends ptData (address, size, and data for a write) as one command; a read fills ptData.data.
@@ -58,6 +59,25 @@ Module modCmd
     Public Function CmdTestReadRxEepromPage(ByRef ptData As T_DATA) As Boolean
         ptData.size = RX_EEPROM_PAGE_SIZE
         Return SendCmd(TARGET_TEST, CMD_TEST_READ_RX_EEPROM_PAGE, PACKET_READ, ptData)
+    End Function
+
+    Public Function CmdTestReadMainCpuVersion(ByRef pStrVersion As String) As Boolean
+        Return ReadVersion(CMD_TEST_READ_MAIN_CPU_VERSION, pStrVersion)
+    End Function
+
+    Public Function CmdTestReadRmCpuVersion(ByRef pStrVersion As String) As Boolean
+        Return ReadVersion(CMD_TEST_READ_RM_CPU_VERSION, pStrVersion)
+    End Function
+
+    ''' <summary>
+    ''' Reads a version: VERSION_SIZE ASCII bytes, padded with zero bytes.
+    ''' </summary>
+    Private Function ReadVersion(ByVal cmd As Byte, ByRef pStrVersion As String) As Boolean
+        Dim tData As New T_DATA With {.size = VERSION_SIZE, .data = New Byte(VERSION_SIZE - 1) {}}
+
+        If Not SendCmd(TARGET_TEST, cmd, PACKET_READ, tData) Then Return False
+        pStrVersion = System.Text.Encoding.ASCII.GetString(tData.data).TrimEnd(Chr(0))
+        Return True
     End Function
 
     Public Function CmdTestWriteRxEepromPage(ByRef ptData As T_DATA) As Boolean
