@@ -12,6 +12,15 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub LeavingTheIpBoxFillsItsPartsWithZeros()
+        Dim frm = ShowForm()
+        frm.MaskedTxtIp.Text = "127.0  .0  .1"
+        frm.MaskedTxtIp.Focus()
+        frm.BtnUpdate.Focus()
+        Assert.Equal("127.000.000.001", frm.MaskedTxtIp.Text)
+    End Sub
+
+    <Fact>
     Public Sub GuiVersionItemShowsItsBox()
         Dim frm = ShowForm()
         Dim text = ReadMsgBox(Sub() frm.GUIVersionToolStripMenuItem.PerformClick())
