@@ -104,7 +104,7 @@ Public Class Device
         Dim ret As E_CMD_RET
         Try
             ret = Work(packet(4), packet(5), address, size, packet, data)
-        Catch ex As ArgumentException   ' outside the memory
+        Catch ex As SystemException     ' an address or size outside the memory
             ret = E_CMD_RET.E_NAK
         End Try
         If ret <> E_CMD_RET.E_ACK Then data = {}
