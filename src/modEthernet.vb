@@ -116,20 +116,23 @@ ERR_IS_CONNECT:
                         Select Case sts
                             ' status:受信サイズget
                             Case 0
-                                rtn = .Read(pRcvData, 0, GET_RCV_SIZE)
+                                ' The header may arrive split across reads.
+                                rtn = .Read(pRcvData, rcvCnt, GET_RCV_SIZE - rcvCnt)
 
                                 ' A zero-byte read means the peer closed the connection.
                                 If rtn = 0 Then
                                     Return False
                                 End If
 
-                                If rtn = GET_RCV_SIZE Then
+                                rcvCnt = rcvCnt + rtn
+                                If rcvCnt = GET_RCV_SIZE Then
                                     lenByteOrder = (pRcvData(2) * 256) + pRcvData(3)
                                     ' Rejects a reply that would overrun the caller's buffer
                                     ' before any payload is read.
                                     If GET_RCV_SIZE + lenByteOrder > pRcvData.Length Then
                                         Return False
                                     End If
+                                    rcvCnt = 0
                                     sts = 1
                                 End If
                                 ' status:受信データget

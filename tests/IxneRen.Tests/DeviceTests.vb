@@ -1,3 +1,5 @@
+Imports System.Net
+Imports System.Net.Sockets
 Imports Xunit
 
 ''' <summary>
@@ -50,5 +52,32 @@ Public Class DeviceTests
             Assert.False(CheckDestination(type))
             DisconnectTarget()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub SendEthernetPacketJoinsAReplyHeaderSplitAcrossSegments()
+        Dim frm = ShowForm()
+        frm.MaskedTxtIp.Text = "127.000.000.001"
+        Dim listener As New TcpListener(IPAddress.Loopback, 50001)
+        listener.Start()
+        Dim peer = Task.Run(Sub()
+                                Using client = listener.AcceptTcpClient(), stream = client.GetStream()
+                                    stream.Read(New Byte(13) {}, 0, 14)
+                                    stream.Write({1, 2}, 0, 2)
+                                    Threading.Thread.Sleep(300)
+                                    stream.Write({0, 3, 7, 8, 9}, 0, 5)
+                                End Using
+                            End Sub)
+        Dim rcv(&H800) As Byte
+        Dim size As Integer
+        Try
+            Assert.True(ConnectTarget())
+            Assert.True(SendEthernetPacket(New Byte(13) {}, 14, rcv, size))
+            Assert.Equal(New Byte() {1, 2, 0, 3, 7, 8, 9}, rcv.Take(size))
+            DisconnectTarget()
+        Finally
+            peer.Wait()
+            listener.Stop()
+        End Try
     End Sub
 End Class
