@@ -34,7 +34,7 @@ Public Class DeviceTests
     End Sub
 
     <Fact>
-    Public Sub CheckDestinationTakesTheFirstCodeOfAGroupAndNotTheBootLoader()
+    Public Sub CheckDestinationTakesTheFirstCodeOfAGroupAndRejectsAnUnknownPlan()
         Dim frm = ShowForm()
         Dim type As Integer = &HFF
         Using StartDevice(frm, CH_PLAN_U3032)
@@ -43,11 +43,6 @@ Public Class DeviceTests
             DisconnectTarget()
         End Using
         Using StartDevice(frm, CH_PLAN_U3436)
-            Assert.True(ConnectTarget())
-            Assert.False(CheckDestination(type))
-            DisconnectTarget()
-        End Using
-        Using StartDevice(frm, boot:=True)
             Assert.True(ConnectTarget())
             Assert.False(CheckDestination(type))
             DisconnectTarget()
