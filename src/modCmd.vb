@@ -52,7 +52,7 @@ Module modCmd
     ''' Reads the 16 ASCII bytes of the boot version information into pData.
     ''' </summary>
     Public Function CmdMainCpuBootVersionInfo(ByVal pData As Byte()) As Boolean
-        Dim tData As New T_DATA With {.size = &H10, .data = pData}
+        Dim tData As New T_DATA With {.size = VERSION_SIZE, .data = pData}
         Return SendCmd(TARGET_MAIN_CPU, CMD_MAIN_CPU_BOOT_VERSION_INFO, PACKET_READ, tData)
     End Function
 

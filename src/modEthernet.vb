@@ -139,7 +139,7 @@ ERR_IS_CONNECT:
                             Case 1
                                 ' Continues after the header and the bytes already received; reads
                                 ' may return partial chunks.
-                                rtn = .Read(pRcvData, 4 + rcvCnt, lenByteOrder - rcvCnt)
+                                rtn = .Read(pRcvData, GET_RCV_SIZE + rcvCnt, lenByteOrder - rcvCnt)
 
                                 ' The connection closed before the announced length arrived.
                                 If rtn = 0 AndAlso lenByteOrder > rcvCnt Then
@@ -149,7 +149,7 @@ ERR_IS_CONNECT:
                                 rcvCnt = rcvCnt + rtn
 
                                 If rcvCnt = lenByteOrder Then
-                                    pRcvSize = 4 + lenByteOrder
+                                    pRcvSize = GET_RCV_SIZE + lenByteOrder
                                     Exit While
                                 End If
                         End Select

@@ -190,7 +190,7 @@ FILE_PATH_ERROR:
         Dim strFormTitle As String = ""
 
         ' update titleをset
-        strFormTitle = TargetInfo.strTarget & " Updater"
+        strFormTitle = TargetInfo.strTarget & " " & STR_UPDATER
         FrmMain.Text = strFormTitle
     End Sub
 #End Region
@@ -281,7 +281,7 @@ ERR_CHANGE_TARGET_TYPE:
         Dim i As Integer
 
         ReDim rcvTmpData(&H0)
-        ReDim rcvTmpData(0).data(&H1F)
+        ReDim rcvTmpData(0).data(RX_EEPROM_PAGE_SIZE - 1)
         '   machine informationのchannel情報address１をset
         rcvTmpData(0).address = &H200
 

@@ -6,7 +6,7 @@ Module modToolStrip
     End Sub
 
     Public Sub Tl_Gui_Version_Job()
-        SubMsg(0)
+        SubMsg(MSG_GUI_VERSION)
     End Sub
 
     ''' <summary>
