@@ -27,7 +27,7 @@ Module modEthernet
         With objTcpClient
             ' DoEvents keeps the form responsive while retrying, which also lets UI events run in
             ' the middle of this loop.
-            While (1)
+            While True
                 My.Application.DoEvents()
                 Try
                     ' Only a successful ping lets the TCP connect go ahead; a failed ping waits
@@ -94,9 +94,7 @@ ERR_IS_CONNECT:
     Public Function SendEthernetPacket(ByVal sndData As Byte(), ByVal sndSize As Integer, ByRef pRcvData As Byte(), _
                                        ByRef pRcvSize As Integer) As Boolean
         Dim rtn As Integer          ' TCP受信処理の結果
-        Dim i As Integer            ' loop cnt
         Dim lenByteOrder As Integer ' endianをすり替えて受信するデータdumpのサイズをget
-        Dim tmpArray(&H800) As Byte
         Dim sts As Integer = 0
         Dim rcvCnt As Integer = 0
 
@@ -111,7 +109,7 @@ ERR_IS_CONNECT:
                     ' TCPの送信
                     .Write(sndData, 0, sndSize)
 
-                    While (1)
+                    While True
                         My.Application.DoEvents()
                         Select Case sts
                             ' status:受信サイズget

@@ -60,12 +60,7 @@ NG_CHK_FILEPATH:
     ''' <remarks></remarks>
     Public Function CheckPackage(ByVal strFilePath As String, ByRef ptFileName As T_FILE_PATH) As Boolean
         Dim fileName As String
-        Dim cnt As Integer = 0
         Dim intGetFile As Integer = 0
-        Dim dataName As String = ""
-        Dim mainCpuFlag As Boolean = False
-        Dim fpgaFlag As Boolean = False
-        Dim remoteFlag As Boolean = False
 
         On Error GoTo FILE_PATH_ERROR
 
@@ -133,7 +128,6 @@ FILE_PATH_ERROR:
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function TrimStrIp(ByVal strIP As String) As String
-        Dim rtnStr As String = ""
         Dim n1, n2, n3, n4 As String
 
         n1 = Mid(strIP, 1, 3)
@@ -146,9 +140,7 @@ FILE_PATH_ERROR:
         n3 = CInt(n3)
         n4 = CInt(n4)
 
-        rtnStr = n1 & "." & n2 & "." & n3 & "." & n4
-
-        Return rtnStr
+        Return n1 & "." & n2 & "." & n3 & "." & n4
     End Function
 
     ''' <summary>
@@ -158,7 +150,6 @@ FILE_PATH_ERROR:
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function ZeroFillStrIp(ByVal strIP As String) As String
-        Dim rtnStr As String = ""
         Dim n1, n2, n3, n4 As String
         Dim cnv1, cnv2, cnv3, cnv4 As Integer
 
@@ -172,9 +163,7 @@ FILE_PATH_ERROR:
         cnv3 = CInt(n3)
         cnv4 = CInt(n4)
 
-        rtnStr = cnv1.ToString("D3") & "." & cnv2.ToString("D3") & "." & cnv3.ToString("D3") & "." & cnv4.ToString("D3")
-
-        Return rtnStr
+        Return cnv1.ToString("D3") & "." & cnv2.ToString("D3") & "." & cnv3.ToString("D3") & "." & cnv4.ToString("D3")
     End Function
 
 
@@ -187,11 +176,8 @@ FILE_PATH_ERROR:
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub InitForm()
-        Dim strFormTitle As String = ""
-
         ' update titleをset
-        strFormTitle = TargetInfo.strTarget & " " & STR_UPDATER
-        FrmMain.Text = strFormTitle
+        FrmMain.Text = TargetInfo.strTarget & " " & STR_UPDATER
     End Sub
 #End Region
 
@@ -243,7 +229,6 @@ ERR_MEM_CMP:
     ''' <remarks></remarks>
     Public Function CheckTarget() As Boolean
         Dim btmp(&H10) As Byte
-        Dim rtn As Boolean = False
         Dim i As Integer
         Dim strTmp As String = ""
 
@@ -255,12 +240,7 @@ ERR_MEM_CMP:
             strTmp = strTmp & Chr(btmp(i))
         Next
 
-        If Mid(strTmp, &HC, &H2) = strTargetKind Then
-            rtn = True
-        Else
-            rtn = False
-        End If
-        Return rtn
+        Return Mid(strTmp, &HC, &H2) = strTargetKind
 
         'Error
 ERR_CHANGE_TARGET_TYPE:
@@ -278,7 +258,6 @@ ERR_CHANGE_TARGET_TYPE:
         Dim rcvTmpData As T_DATA()
         Dim chInfoAddress As Long
         Dim rcvData As Byte
-        Dim i As Integer
 
         ReDim rcvTmpData(&H0)
         ReDim rcvTmpData(0).data(RX_EEPROM_PAGE_SIZE - 1)
