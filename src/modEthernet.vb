@@ -94,7 +94,7 @@ ERR_IS_CONNECT:
     Public Function SendEthernetPacket(ByVal sndData As Byte(), ByVal sndSize As Integer, ByRef pRcvData As Byte(), _
                                        ByRef pRcvSize As Integer) As Boolean
         Dim rtn As Integer          ' TCP受信処理の結果
-        Dim lenByteOrder As Integer ' endianをすり替えて受信するデータdumpのサイズをget
+        Dim rcvDataLen As Integer   ' endianをすり替えて受信するデータdumpのサイズをget
         Dim sts As Integer = 0
         Dim rcvCnt As Integer = 0
 
@@ -124,10 +124,10 @@ ERR_IS_CONNECT:
 
                                 rcvCnt = rcvCnt + rtn
                                 If rcvCnt = GET_RCV_SIZE Then
-                                    lenByteOrder = (pRcvData(2) * 256) + pRcvData(3)
+                                    rcvDataLen = (pRcvData(2) * 256) + pRcvData(3)
                                     ' Rejects a reply that would overrun the caller's buffer
                                     ' before any payload is read.
-                                    If GET_RCV_SIZE + lenByteOrder > pRcvData.Length Then
+                                    If GET_RCV_SIZE + rcvDataLen > pRcvData.Length Then
                                         Return False
                                     End If
                                     rcvCnt = 0
@@ -137,17 +137,17 @@ ERR_IS_CONNECT:
                             Case 1
                                 ' Continues after the header and the bytes already received; reads
                                 ' may return partial chunks.
-                                rtn = .Read(pRcvData, GET_RCV_SIZE + rcvCnt, lenByteOrder - rcvCnt)
+                                rtn = .Read(pRcvData, GET_RCV_SIZE + rcvCnt, rcvDataLen - rcvCnt)
 
                                 ' The connection closed before the announced length arrived.
-                                If rtn = 0 AndAlso lenByteOrder > rcvCnt Then
+                                If rtn = 0 AndAlso rcvDataLen > rcvCnt Then
                                     Return False
                                 End If
 
                                 rcvCnt = rcvCnt + rtn
 
-                                If rcvCnt = lenByteOrder Then
-                                    pRcvSize = GET_RCV_SIZE + lenByteOrder
+                                If rcvCnt = rcvDataLen Then
+                                    pRcvSize = GET_RCV_SIZE + rcvDataLen
                                     Exit While
                                 End If
                         End Select

@@ -228,19 +228,19 @@ ERR_MEM_CMP:
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function CheckTarget() As Boolean
-        Dim btmp(&H10) As Byte
+        Dim bootVersionInfo(&H10) As Byte
         Dim i As Integer
-        Dim strTmp As String = ""
+        Dim strBootVersionInfo As String = ""
 
         ' cmd実行
-        If Not CmdMainCpuBootVersionInfo(btmp) Then GoTo ERR_CHANGE_TARGET_TYPE
+        If Not CmdMainCpuBootVersionInfo(bootVersionInfo) Then GoTo ERR_CHANGE_TARGET_TYPE
 
         ' 12byte目から2byte機種checkなので、get
         For i = 0 To &HF
-            strTmp = strTmp & Chr(btmp(i))
+            strBootVersionInfo = strBootVersionInfo & Chr(bootVersionInfo(i))
         Next
 
-        Return Mid(strTmp, &HC, &H2) = strTargetKind
+        Return Mid(strBootVersionInfo, &HC, &H2) = strTargetKind
 
         'Error
 ERR_CHANGE_TARGET_TYPE:
